@@ -398,11 +398,9 @@ Public Class mGuia
 #End Region
 
     Private Sub mGuia_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
-        ' An empty message list means no language was chosen yet. Closing then exits without the
-        ' confirmation, which needs messages 10 and 11.
-        If mensagens.Count = 0 Then
-            Application.Exit()
-        Else
+        ' An empty message list means no language was chosen yet. Closing then goes on without the
+        ' confirmation, which needs messages 10 and 11; so it does once the credits are shown.
+        If mensagens.Count <> 0 And timerSaida Is Nothing Then
             '** guia
             Dim mensagem As String = CStr(mensagens.Item(10))
             Dim tit As String = CStr(mensagens.Item(11))
@@ -412,7 +410,8 @@ Public Class mGuia
                 MsgBoxResult.Yes Then
                 sair_aplicacao()
             End If
-
+            ' The form stays for the credits, or because the answer was No.
+            e.Cancel = True
         End If
     End Sub
     Private Sub sair_aplicacao()
@@ -448,7 +447,6 @@ Public Class mGuia
 
     Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
         Me.Close()
-        System.Windows.Forms.Application.Exit()
     End Sub
 
     Private Sub MenuItem4_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
@@ -576,9 +574,8 @@ Public Class mGuia
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
 
         Dim mp As System.Drawing.Point
-        ' Control.MousePosition is in screen coordinates. It equals picture coordinates here only
-        ' because the form is full screen at (0,0) and PictureBox1 sits at (0,0).
-        mp = New System.Drawing.Point(Control.MousePosition.X, Control.MousePosition.Y)
+        ' Control.MousePosition is in screen coordinates, turned into PictureBox1's.
+        mp = PictureBox1.PointToClient(Control.MousePosition)
 
         Dim x, y As Integer
 
@@ -643,11 +640,12 @@ Public Class mGuia
             i = i + 4
         Next
         ' The tile name is taken apart as prefix, row digit, "_" and column digit. For
-        ' "...\mapa1_2.jpg", id1 = 2, id_zoom = 1 and link1 ends as "mapa". Each number must be a
-        ' single digit, because exactly two and then one character are cut off.
+        ' "...\mapa1_2.jpg" (the platform's separator), id1 = 2, id_zoom = 1 and link1 ends as
+        ' "mapa". Each number must be a single digit, because exactly two and then one character
+        ' are cut off.
         Dim link1 As String
         link1 = link.Substring(0, link.LastIndexOf("."))
-        link1 = link1.Substring(link1.LastIndexOf("\") + 1)
+        link1 = link1.Substring(link1.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         Dim dif1 As Int32 = link1.LastIndexOf("_") + 1
         Dim id1 As Int32 = link1.Substring(dif1, link1.Length - dif1)
         link1 = link1.Substring(0, link1.Length - 2)

@@ -81,7 +81,9 @@ Public Class InicioTests
         Assert.Equal(2, visto.Count)
         Assert.Null(f.Menu)
         Assert.Equal(5000, f.timerSaida.Interval)
-        ' What the timer's Application.Exit does: the form closes without a second question.
+        ' What the timer's Application.Exit does, without ending the test run: the form closes
+        ' without a second question.
+        f.timerSaida.Stop()
         f.Close()
         Assert.True(f.IsDisposed)
     End Sub

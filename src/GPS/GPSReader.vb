@@ -54,7 +54,10 @@ Public Class GPSReader
         If Not isOpen Then
             Exit Sub
         End If
-        recebido &= porta.ReadExisting()
+        ' ReadExisting waits for data when none has arrived, so it is only called when some has.
+        If porta.BytesToRead > 0 Then
+            recebido &= porta.ReadExisting()
+        End If
         Dim fim As Int32 = recebido.LastIndexOf(vbLf)
         If fim < 0 Then
             Exit Sub

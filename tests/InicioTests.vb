@@ -62,6 +62,16 @@ Public Class InicioTests
     End Sub
 
     <Fact>
+    Sub AnIntroductionWithoutPagesShowsItsNameOnly()
+        Dim c As New mGuia.Content(Nothing, "", New ArrayList, "", "Intro", New ArrayList From {0, 1, "Previous", "Next", "Back"})
+        c.Show()
+        Assert.Equal("Intro", c.lblNome.Text)
+        Assert.Null(c.pbImagem.Image)
+        Assert.False(c.mnuSeguinte.Enabled)
+        c.Dispose()
+    End Sub
+
+    <Fact>
     Sub ExitOnTheFirstScreenClosesWithoutAsking()
         Dim f = Abrir()
         f.MenuItem5.PerformClick()

@@ -6,13 +6,6 @@
 Public Class Content
     Inherits System.Windows.Forms.Form
 
-    Private Declare Function PlaySound Lib "Coredll" Alias _
-    "PlaySoundW" (ByVal lpszName As String, ByVal hModule As Int32, _
-    ByVal dwFlags As Int32) As Int32
-
-    Private Const SND_ASYNC As Int32 = &H1
-    Private Const SND_FILENAME As Int32 = &H20000
-
     Private paginas As ArrayList
     Private directoria As String
     Private pagina_actual As Int32 = 0
@@ -85,7 +78,7 @@ Public Class Content
         txtTexto.Text = pg.texto
         mnuAnterior.Enabled = pagina_actual > 0
         mnuSeguinte.Enabled = pagina_actual < paginas.Count - 1
-        PlaySound(directoria & pg.som, 0, SND_ASYNC Or SND_FILENAME)
+        mGuia.PlaySound(directoria & pg.som, 0, mGuia.SND_ASYNC Or mGuia.SND_FILENAME)
     End Sub
 
     Private Sub mnuAnterior_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuAnterior.Click

@@ -46,12 +46,12 @@ Public Class mGuia
     Private actualiza_mapa As Boolean = True
     Private conteudo_mapa As New ArrayList()
 
-    Private Declare Function PlaySound Lib "Coredll" Alias _
+    Friend Declare Function PlaySound Lib "Coredll" Alias _
     "PlaySoundW" (ByVal lpszName As String, ByVal hModule As Int32, _
     ByVal dwFlags As Int32) As Int32
 
-    Private Const SND_ASYNC As Int32 = &H1
-    Private Const SND_FILENAME As Int32 = &H20000
+    Friend Const SND_ASYNC As Int32 = &H1
+    Friend Const SND_FILENAME As Int32 = &H20000
 
     Private Sub PlaySound(ByRef sName As String)
         ' With flags 0 the sound plays synchronously, so the caller waits until it ends.

@@ -8,7 +8,7 @@ Partial Public Class mGuia
                 components = New System.ComponentModel.Container
 
 
-                For Each c As Control In Me.Controls
+                For Each c As Control In New ArrayList(Me.Controls)
                     c.Dispose()
                 Next
 

@@ -627,6 +627,7 @@ Public Class mGuia
                 End If
                 formConteudo.ShowDialog()
                 actualiza_mapa = True
+                formConteudo.Dispose()
                 formConteudo = Nothing
                 conteudo_mapa.Item(i + 2) = "Y"
                 desenhar_mapa()
@@ -639,6 +640,8 @@ Public Class mGuia
             ' the offsets above.
             i = i + 4
         Next
+        ' No tile has been shown yet (first screen, or the general map just after Forward).
+        If link Is Nothing Then Exit Sub
         ' The tile name is taken apart as prefix, row digit, "_" and column digit. For
         ' "...\mapa1_2.jpg" (the platform's separator), id1 = 2, id_zoom = 1 and link1 ends as
         ' "mapa". Each number must be a single digit, because exactly two and then one character
@@ -867,7 +870,7 @@ Public Class mGuia
         Try
             stream = New FileStream(gpsdoc, FileMode.Open)
         Catch
-
+            Return False
         End Try
         Dim doc As New XmlDocument()
         doc.XmlResolver = Nothing
@@ -942,6 +945,7 @@ Public Class mGuia
             actualiza_mapa = True
             System.Windows.Forms.Cursor.Hide()
 
+            formConteudo.Dispose()
             formConteudo = Nothing
         End If
 

@@ -23,12 +23,16 @@ Public Class xmlRead
         Try
             fs = New IO.FileStream(path.ToString, IO.FileMode.Open)
         Catch ex As Exception
-
+            fs = Nothing
         End Try
 
         If Not fs Is Nothing Then
             xd = New Xml.XmlDocument
-            xd.Load(fs)
+            Try
+                xd.Load(fs)
+            Finally
+                fs.Close()
+            End Try
             Dim xnode As Xml.XmlNode
             Dim elem As Xml.XmlElement = xd.DocumentElement
             Dim tam As Integer = elem.ChildNodes.Count
@@ -67,7 +71,6 @@ Public Class xmlRead
 
             xd = Nothing
             nomeTag = Nothing
-            fs.Close()
         End If
         Return info
 

@@ -33,8 +33,12 @@ Public Class DadosTests
             "<p><i>1</i><m>a.png</m><s>a.wav</s><t>Um</t></p><p><i>2</i><m>b.png</m><s>b.wav</s><t>Dois</t></p></ponto></pontos>")
         Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
-        Dim info = New mGuia.xmlRead().LerXML(pasta, New ArrayList)
+        Dim leitor As New mGuia.xmlRead
+        Dim info = leitor.LerXML(pasta, New ArrayList)
         Threading.Thread.CurrentThread.CurrentCulture = cultura
+        ' A folder without info.xml leaves the points as they are, also on a second call.
+        Assert.Same(info, leitor.LerXML(pasta & "nenhum" & IO.Path.DirectorySeparatorChar, info))
+        Assert.Equal(2, info.Count)
 
         Dim intro As mGuia.Dados.Ponto = info(0)
         Dim ponto As mGuia.Dados.Ponto = info(1)

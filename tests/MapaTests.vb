@@ -10,6 +10,9 @@ Public Class MapaTests
     Sub ZoomShowsTheFirstTileWithItsPointsAndBack()
         Dim f = Abrir("English", "Old Town")
         Dim geral As Image = f.PictureBox1.Image
+        ' No tile yet: a tap on the general map does nothing.
+        Tocar(f, 120, 149)
+        Assert.Same(geral, f.PictureBox1.Image)
         f.MenuItem4.PerformClick()
         Assert.Equal("- Zoom", f.MenuItem4.Text)
         Assert.Equal("mapa0_0.jpg", Tile(f))

@@ -28,6 +28,10 @@ Public Class Mapa
     ''' </summary>
     Public Sub ApresentarMapa(ByVal link As String, ByVal conteudo_mapa As ArrayList, ByVal gpsinfo As String)
         Dim tile As New Bitmap(link)
+        ' The tile drawn before is freed: on the GPS timer this runs every tick.
+        If _imagem IsNot Nothing Then
+            _imagem.Dispose()
+        End If
         _imagem = New Bitmap(tile)
         tile.Dispose()
         Dim g As Graphics = Graphics.FromImage(_imagem)

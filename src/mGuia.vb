@@ -449,7 +449,7 @@ Public Class mGuia
         Me.Close()
     End Sub
 
-    Private Sub MenuItem4_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
         If Not viuMapa Then ''' Se ainda nao viu mapa
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             System.Windows.Forms.Cursor.Show()
@@ -795,7 +795,7 @@ Public Class mGuia
             desenhar_mapa()
         End If
     End Sub
-    Private Sub tmRefresh_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+    Private Sub tmMapa_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
     tmMapa.Tick
         If actualiza_mapa Then
             Actualiza_posicao()

@@ -25,7 +25,7 @@ Public Class GPSTests
         For i As Integer = 1 To 100
             Threading.Thread.Sleep(100)
             Chamar(f, "tmHotspots_Tick", Nothing, Nothing)
-            Chamar(f, "tmRefresh_Tick", Nothing, Nothing)
+            Chamar(f, "tmMapa_Tick", Nothing, Nothing)
             If condicao() Then
                 Exit Sub
             End If

@@ -111,7 +111,7 @@ Public Class mGuia
             ' Any exception escaping the form ends the application after this message box.
             System.Windows.Forms.Application.Run(New mGuia)
         Catch ex As System.Exception
-            MsgBox(" " & ex.Message.ToString(), MsgBoxStyle.Critical, "ERRO")
+            MsgBox(" " & ex.Message, MsgBoxStyle.Critical, "ERRO")
         End Try
 
         System.Windows.Forms.Cursor.Hide()
@@ -171,9 +171,7 @@ Public Class mGuia
 
         If myPercursos.Ler Then
 
-            Dim cb_Lingua As New ArrayList()
-            cb_Lingua = myPercursos.Lingua
-            Me.cbIdioma.DataSource = cb_Lingua
+            Me.cbIdioma.DataSource = myPercursos.Lingua
 
         Else
             MsgBox("The application will be finished, because isn't possible to read any course. Verify if the courses exists in the ""ELDATRA"" folder.", MsgBoxStyle.Critical, "Erro")
@@ -230,7 +228,7 @@ Public Class mGuia
             If idioma = children.LocalName Then
                 For d As Int32 = 0 To children.ChildNodes.Count - 1
                     msg = children.ChildNodes(d)
-                    mensagens.Add(msg.InnerText.ToString())
+                    mensagens.Add(msg.InnerText)
                 Next
                 Exit For
             End If
@@ -514,7 +512,6 @@ Public Class mGuia
         conteudo_mapa.Clear()
 
         Dim lat_inf, lng_inf, lat_sup, lng_sup, dif_px, dif_py, dif_lat, dif_long As Double
-        Dim ponto As Object
 
         lat_sup = dados_mapa.latOrigem
         lat_inf = dados_mapa.latDestino
@@ -525,46 +522,42 @@ Public Class mGuia
         dif_px = dados_mapa.dif_px
         dif_long = dados_mapa.dif_Long
 
-        Dim newX, newY, invX, invY As Int32
+        Dim newX, newY As Int32
         ' A coordinate of 0 means no GPS fix. The current position is then left off the map.
         If lat <> 0 And lng <> 0 Then
-            ' Converts degrees to pixels from the tile's top-left corner: y = (latOrigem - lat) *
-            ' dif_py / dif_Lat and x = (lng - lngOrigem) * dif_px / dif_Long. With latOrigem
-            ' 38.72, dif_Lat 0.01 and dif_py 300, a latitude of 38.715 gives y = 150. The double
-            ' negation cancels, and the assignment to Int32 rounds the result.
-            newY = -((lat - lat_sup) * dif_py) / dif_lat
-            newX = -((lng - lng_inf) * dif_px) / dif_long
-            invX = -newX
-            invY = -newY
+            ' Converts degrees to pixels from the tile's top-left corner: y = (lat - latOrigem) *
+            ' dif_py / dif_Lat and x = (lng - lngOrigem) * dif_px / dif_Long. dif_Lat is south
+            ' minus north, so with latOrigem 38.72, dif_Lat -0.01 and dif_py 300 a latitude of
+            ' 38.715 gives y = 150. The assignment to Int32 rounds the result.
+            newY = (lat - lat_sup) * dif_py / dif_lat
+            newX = (lng - lng_inf) * dif_px / dif_long
 
             ' The current position uses id 0, the name "Ponto Actual" and the flag "A", keeping
             ' the same five-entry layout as the points of interest.
             conteudo_mapa.Add(0)
             conteudo_mapa.Add("Ponto Actual")
-            conteudo_mapa.Add(invX)
-            conteudo_mapa.Add(invY)
+            conteudo_mapa.Add(newX)
+            conteudo_mapa.Add(newY)
             conteudo_mapa.Add("A")
 
         End If
 
-        Dim ponto1 As Dados.Ponto
+        Dim ponto As Dados.Ponto
 
-        For ponto = 0 To info.Count - 1
-            ponto1 = info(ponto)
+        For i As Int32 = 0 To info.Count - 1
+            ponto = info(i)
 
             ' posx is compared as latitude and posy as longitude. Only points inside this tile's
             ' box are drawn or can be tapped.
-            If ponto1.posx <= CDbl(lat_sup) And ponto1.posx >= CDbl(lat_inf) And ponto1.posy >= CDbl(lng_inf) And ponto1.posy <= CDbl(lng_sup) Then
-                conteudo_mapa.Add(ponto1.id)
-                conteudo_mapa.Add(ponto1.nome)
-                newY = -((ponto1.posx - lat_sup) * dif_py) / dif_lat
-                newX = -((ponto1.posy - lng_inf) * dif_px) / dif_long
-                invX = -newX
-                invY = -newY
+            If ponto.posx <= lat_sup And ponto.posx >= lat_inf And ponto.posy >= lng_inf And ponto.posy <= lng_sup Then
+                conteudo_mapa.Add(ponto.id)
+                conteudo_mapa.Add(ponto.nome)
+                newY = (ponto.posx - lat_sup) * dif_py / dif_lat
+                newX = (ponto.posy - lng_inf) * dif_px / dif_long
 
-                conteudo_mapa.Add(invX)
-                conteudo_mapa.Add(invY)
-                conteudo_mapa.Add(ponto1.visitado)
+                conteudo_mapa.Add(newX)
+                conteudo_mapa.Add(newY)
+                conteudo_mapa.Add(ponto.visitado)
             End If
 
 
@@ -586,7 +579,7 @@ Public Class mGuia
         ' conteudo_mapa is a flat list with five entries per map point: id, name, x, y and visited
         ' flag. The loop starts at 2, the x of the first record, so i-2 is that record's id and
         ' i+2 its visited flag.
-        Dim i As Object
+        Dim i As Int32
         'hotspots
 
         For i = 2 To conteudo_mapa.Count - 1
@@ -668,8 +661,7 @@ Public Class mGuia
                 dados_mapa = mapas.Item(cont)
                 nome2 = dados_mapa.link_mapa.Substring(dados_mapa.link_mapa.LastIndexOf("\") + 1)
                 If nome2 = nome1 Then
-                    Dim link_novo_mapa As String = dados_mapa.link_mapa
-                    link = directoria & link_novo_mapa
+                    link = directoria & dados_mapa.link_mapa
                     determinar_pontos_mapa()
                     id_mapa = dados_mapa.id
                     desenhar_mapa()
@@ -689,8 +681,7 @@ Public Class mGuia
                 dados_mapa = mapas.Item(cont)
                 nome2 = dados_mapa.link_mapa.Substring(dados_mapa.link_mapa.LastIndexOf("\") + 1)
                 If nome2 = nome1 Then
-                    Dim link_novo_mapa As String = dados_mapa.link_mapa
-                    link = directoria & link_novo_mapa
+                    link = directoria & dados_mapa.link_mapa
                     determinar_pontos_mapa()
                     id_mapa = dados_mapa.id
                     desenhar_mapa()
@@ -710,8 +701,7 @@ Public Class mGuia
                 dados_mapa = mapas.Item(cont)
                 nome2 = dados_mapa.link_mapa.Substring(dados_mapa.link_mapa.LastIndexOf("\") + 1)
                 If nome2 = nome1 Then
-                    Dim link_novo_mapa As String = dados_mapa.link_mapa
-                    link = directoria & link_novo_mapa
+                    link = directoria & dados_mapa.link_mapa
                     determinar_pontos_mapa()
                     id_mapa = dados_mapa.id
                     desenhar_mapa()
@@ -730,8 +720,7 @@ Public Class mGuia
                 dados_mapa = mapas.Item(cont)
                 nome2 = dados_mapa.link_mapa.Substring(dados_mapa.link_mapa.LastIndexOf("\") + 1)
                 If nome2 = nome1 Then
-                    Dim link_novo_mapa As String = dados_mapa.link_mapa
-                    link = directoria & link_novo_mapa
+                    link = directoria & dados_mapa.link_mapa
                     determinar_pontos_mapa()
                     id_mapa = dados_mapa.id
                     desenhar_mapa()
@@ -807,9 +796,8 @@ Public Class mGuia
         ' An id of 0 means no tile has been chosen yet, so the first entry of mapas is used.
         If dados_mapa.id = 0 Then
             dados_mapa = mapas.Item(0)
-            Dim link_mapa = dados_mapa.link_mapa
             id_mapa = dados_mapa.id
-            link = directoria & link_mapa
+            link = directoria & dados_mapa.link_mapa
             determinar_pontos_mapa()
         End If
         desenhar_mapa()
@@ -878,8 +866,8 @@ Public Class mGuia
         Dim root As XmlElement = doc.DocumentElement
         ' config.xml must hold the port as its first child and the baud rate as its second. The
         ' baud text is converted to Int32.
-        port = root.ChildNodes.Item(0).InnerText.ToString
-        baud = root.ChildNodes.Item(1).InnerText.ToString
+        port = root.ChildNodes.Item(0).InnerText
+        baud = root.ChildNodes.Item(1).InnerText
         stream.Close()
         Return True
 
@@ -900,7 +888,7 @@ Public Class mGuia
             ponto = info.Item(i)
             ' raio is turned into degrees by dividing by 1,000,000, so raio 1000 gives a
             ' half-width of 0.001 degrees. The test region is a square in degrees, not a circle.
-            dif = CDbl(ponto.raio / 1000000)
+            dif = ponto.raio / 1000000
 
             lat_inf = ponto.posx - dif
             lat_sup = ponto.posx + dif

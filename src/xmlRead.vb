@@ -18,8 +18,6 @@ Public Class xmlRead
         Dim path As New System.Text.StringBuilder
         path.Append(directoria).Append("info.xml")
 
-        Dim nomeTag() As String
-
         Try
             fs = New IO.FileStream(path.ToString, IO.FileMode.Open)
         Catch ex As Exception
@@ -35,13 +33,10 @@ Public Class xmlRead
             End Try
             Dim xnode As Xml.XmlNode
             Dim elem As Xml.XmlElement = xd.DocumentElement
-            Dim tam As Integer = elem.ChildNodes.Count
-            ReDim nomeTag(elem.ChildNodes.Count)
             Dim tam2 As Integer = elem.FirstChild.ChildNodes.Count
             Dim n1 As Integer
             Dim n2 As Integer = 0
             For Each xnode In elem.ChildNodes
-                n1 = 0
                 Dim p As Dados.Ponto = Nothing
                 ' Children are read by position, not tag name: 0 id, 1 name, 2 x, 3 y, 4 radius.
                 p.id = elem.ChildNodes(n2).ChildNodes(0).InnerText
@@ -52,7 +47,6 @@ Public Class xmlRead
                 p.raio = Convert.ToInt16(elem.ChildNodes(n2).ChildNodes(4).InnerText)
                 p.paginas = New ArrayList
                 tam2 = elem.ChildNodes(n2).ChildNodes.Count
-                Dim n3 As Integer = 0
 
                 ' Every child from index 5 is a page with id, image, sound, text in that order;
                 ' five children give no pages.
@@ -70,7 +64,6 @@ Public Class xmlRead
             Next
 
             xd = Nothing
-            nomeTag = Nothing
         End If
         Return info
 
